@@ -131,12 +131,14 @@ int SetupDiGetDeviceInterfaceDetailW(void *set, SP_DEVICE_INTERFACE_DATA *data, 
     return 1;
 }
 
-int SetupDiDestroyDeviceInfoList(void *set) {
-    int slot = lookup(set, 1);
+static int free_handle(void *handle, int kind) {
+    int slot = lookup(handle, kind);
     if (slot < 0) return fail(ERROR_INVALID_HANDLE);
     handles[slot].kind = 0;
     return 1;
 }
+
+int SetupDiDestroyDeviceInfoList(void *set) { return free_handle(set, 1); }
 
 void *CreateFileW(const uint16_t *name, uint32_t access, uint32_t share, void *security, uint32_t creation,
                   uint32_t flags, void *template_file) {
@@ -199,9 +201,4 @@ int DeviceIoControl(void *device, uint32_t code, void *in, uint32_t in_size, voi
     return 1;
 }
 
-int CloseHandle(void *handle) {
-    int slot = lookup(handle, 2);
-    if (slot < 0) return fail(ERROR_INVALID_HANDLE);
-    handles[slot].kind = 0;
-    return 1;
-}
+int CloseHandle(void *handle) { return free_handle(handle, 2); }

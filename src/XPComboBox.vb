@@ -119,7 +119,6 @@ Public Class XPComboBox
 
       If (m.Msg = WM_PAINT) AndAlso CanPaintChrome() Then
          PaintXpChrome()
-         Return
       End If
    End Sub
 
